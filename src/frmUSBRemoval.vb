@@ -308,9 +308,9 @@ Public Class frmUSBRemoval
                 OFD.Title = "Locate Master Software Tools Application Folder"
                 If OFD.ShowDialog = DialogResult.OK Then
                     MSTFolder = OFD.FileName
-                    ' Cutting after the last backslash keeps it: "C:\Tools\MST.exe" becomes
-                    ' "C:\Tools\".
-                    i = InStrRev(MSTFolder, "\")
+                    ' Cutting after the last separator keeps it: "C:\Tools\MST.exe" becomes
+                    ' "C:\Tools\" (the dialog names the file with the system's separator).
+                    i = InStrRev(MSTFolder, Path.DirectorySeparatorChar)
                     If i > 0 Then
                         MSTFolder = MSTFolder.Substring(0, i)
                     End If

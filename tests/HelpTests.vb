@@ -1,0 +1,40 @@
+Public Class HelpTests
+
+    <Fact>
+    Public Sub J10_HelpLinkShowsHelpTextAndSwapsPictures()
+        Using mst As New MstInRegistry(), boxes As New MessageBoxes()
+            Dim f As frmUSBRemoval = Wizard.Start()
+            Try
+                Wizard.Click(f.lblHelp)
+                Dim help As frmHelp = Wizard.OpenForm(Of frmHelp)()
+                Assert.Equal(File.ReadAllText(Path.Combine(Application.StartupPath, "Help.txt")), help.txtHelpText.Text)
+                Dim problem As Image = help.pctrDeviceManager.Image
+                Assert.Equal(New Size(320, 400), problem.Size)
+                Wizard.Click(help.lblGoodInstall)
+                Dim correct As Image = help.pctrDeviceManager.Image
+                Assert.NotSame(problem, correct)
+                Wizard.Click(help.lblBadInstall)
+                Assert.NotSame(correct, help.pctrDeviceManager.Image)
+                Wizard.Click(help.bttnClose)
+                Assert.True(Wizard.WaitFor(Function() Wizard.OpenForm(Of frmHelp)() Is Nothing))
+            Finally
+                f.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J10_WithoutHelpTxtSaysTheFileIsMissing()
+        Dim helpFile As String = Path.Combine(Application.StartupPath, "Help.txt")
+        File.Move(helpFile, helpFile & ".away")
+        Try
+            Using help As New frmHelp()
+                help.Show()
+                Assert.Equal("Help file is missing.", help.txtHelpText.Text)
+            End Using
+        Finally
+            File.Move(helpFile & ".away", helpFile)
+        End Try
+    End Sub
+
+End Class

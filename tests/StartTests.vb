@@ -1,0 +1,67 @@
+Public Class StartTests
+
+    <Fact>
+    Public Sub J1_FindsMstThroughTheRegistryAndShowsPage1()
+        Using mst As New MstInRegistry(), boxes As New MessageBoxes()
+            Dim f As frmUSBRemoval = Wizard.Start()
+            Try
+                Assert.Equal("", boxes.Captions())
+                Assert.Equal(mst.Folder, f.lblMSTPath.Text)
+                Assert.Equal("Page 1", f.lblPage.Text)
+                Assert.StartsWith("This program will guide you through the installation", f.lblInstructions.Text)
+                Assert.Equal(20, f.Top)
+                Assert.Equal((Screen.PrimaryScreen.WorkingArea.Width - f.Width) / 2, f.Left, 0.5)
+            Finally
+                f.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J1_WithoutMstCancelClosesTheWizard()
+        Using mst As New MstInRegistry(installed:=False), boxes As New MessageBoxes()
+            boxes.Answer("Application folder not found", DialogResult.Cancel)
+            Dim f As frmUSBRemoval = Wizard.Start()
+            Try
+                Assert.Equal("Application folder not found, MST not found", boxes.Captions())
+                Assert.Contains("You must install Master Software Tools", boxes.Shown(1))
+                Assert.True(Wizard.WaitFor(Function() Not f.Visible))
+                Assert.Equal("Master Software Tools installation not found.", f.lblMSTPath.Text)
+            Finally
+                f.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("2 5 1 2600 2", "")>
+    <InlineData("2 5 0 2195 3", "Service Pack Notice: Rendalor USB Driver Installation Warning!" & vbCrLf & vbCrLf & "Target OS: Windows 2K (Build 2195 - Service Pack: 3)")>
+    <InlineData("2 6 0 6000 0", "Unsupported OS: Rendalor USB Driver Installation Warning:" & vbCrLf & vbCrLf & "Target OS:  (Build 6000)")>
+    Public Sub J2_WarnsOnOldServicePacksAndUnsupportedSystems(ByVal windowsVersion As String, ByVal warning As String)
+        Using mst As New MstInRegistry(), boxes As New MessageBoxes()
+            Dim f As frmUSBRemoval = Wizard.Start(windowsVersion)
+            Try
+                Assert.Equal(If(warning = "", 0, 1), boxes.Shown.Count)
+                If warning <> "" Then Assert.StartsWith(warning, boxes.Shown(0))
+                Assert.Equal("Page 1", f.lblPage.Text)
+            Finally
+                f.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J13_HelpRequestedShowsItsMessage()
+        Using mst As New MstInRegistry(), boxes As New MessageBoxes()
+            Dim f As frmUSBRemoval = Wizard.Start()
+            Try
+                ' What Windows sends the focused window on F1.
+                Wizard.Raise(f, "OnHelpRequested", New HelpEventArgs(Control.MousePosition))
+                Assert.Equal("USBremove: Help Requested", Assert.Single(boxes.Shown))
+            Finally
+                f.Dispose()
+            End Try
+        End Using
+    End Sub
+
+End Class
