@@ -2,7 +2,7 @@ Public Class HelpTests
 
     <Fact>
     Public Sub J10_HelpLinkShowsHelpTextAndSwapsPictures()
-        Using mst As New MstInRegistry(), boxes As New MessageBoxes()
+        Using machine As New Machine(), boxes As New MessageBoxes()
             Dim f As frmUSBRemoval = Wizard.Start()
             Try
                 Wizard.Click(f.lblHelp)

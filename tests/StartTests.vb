@@ -2,11 +2,11 @@ Public Class StartTests
 
     <Fact>
     Public Sub J1_FindsMstThroughTheRegistryAndShowsPage1()
-        Using mst As New MstInRegistry(), boxes As New MessageBoxes()
+        Using machine As New Machine(), boxes As New MessageBoxes()
             Dim f As frmUSBRemoval = Wizard.Start()
             Try
                 Assert.Equal("", boxes.Captions())
-                Assert.Equal(mst.Folder, f.lblMSTPath.Text)
+                Assert.Equal(machine.MstFolder, f.lblMSTPath.Text)
                 Assert.Equal("Page 1", f.lblPage.Text)
                 Assert.StartsWith("This program will guide you through the installation", f.lblInstructions.Text)
                 Assert.Equal(20, f.Top)
@@ -19,7 +19,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub J1_WithoutMstCancelClosesTheWizard()
-        Using mst As New MstInRegistry(installed:=False), boxes As New MessageBoxes()
+        Using machine As New Machine(installed:=False), boxes As New MessageBoxes()
             boxes.Answer("Application folder not found", DialogResult.Cancel)
             Dim f As frmUSBRemoval = Wizard.Start()
             Try
@@ -38,7 +38,7 @@ Public Class StartTests
     <InlineData("2 5 0 2195 3", "Service Pack Notice: Rendalor USB Driver Installation Warning!" & vbCrLf & vbCrLf & "Target OS: Windows 2K (Build 2195 - Service Pack: 3)")>
     <InlineData("2 6 0 6000 0", "Unsupported OS: Rendalor USB Driver Installation Warning:" & vbCrLf & vbCrLf & "Target OS:  (Build 6000)")>
     Public Sub J2_WarnsOnOldServicePacksAndUnsupportedSystems(ByVal windowsVersion As String, ByVal warning As String)
-        Using mst As New MstInRegistry(), boxes As New MessageBoxes()
+        Using machine As New Machine(), boxes As New MessageBoxes()
             Dim f As frmUSBRemoval = Wizard.Start(windowsVersion)
             Try
                 Assert.Equal(If(warning = "", 0, 1), boxes.Shown.Count)
@@ -52,7 +52,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub J13_HelpRequestedShowsItsMessage()
-        Using mst As New MstInRegistry(), boxes As New MessageBoxes()
+        Using machine As New Machine(), boxes As New MessageBoxes()
             Dim f As frmUSBRemoval = Wizard.Start()
             Try
                 ' What Windows sends the focused window on F1.

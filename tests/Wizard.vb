@@ -38,6 +38,13 @@ Module Wizard
         Return condition()
     End Function
 
+    ''' <summary>Presses or releases a key on the X display, e.g. "keydown Control_L".</summary>
+    Public Sub Keyboard(ByVal action As String)
+        Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", action) With {.UseShellExecute = False})
+            xdotool.WaitForExit()
+        End Using
+    End Sub
+
     Public Function OpenForm(Of T As Form)() As T
         Return Application.OpenForms.OfType(Of T)().FirstOrDefault()
     End Function
@@ -81,35 +88,48 @@ Public Class MessageBoxes
 End Class
 
 ''' <summary>
-''' Puts MST.exe into a new folder and names it in HKCR Applications\MST.exe\shell\open\command
-''' (an empty folder name leaves MST nowhere); Dispose puts the old value back.
+''' A machine for the wizard: MST.exe in a new folder that HKCR Applications\MST.exe\shell\open\command
+''' names (with installed False, MST is nowhere), a new INF folder as the current folder, and a new
+''' STANDIN_LOG file for the stand-ins' calls. Dispose puts the registry value and the folder back.
 ''' </summary>
-Public Class MstInRegistry
+Public Class Machine
     Implements IDisposable
 
     Private Const KeyPath As String = "Applications\MST.exe\shell\open\command"
     Private ReadOnly OldValue As Object
-    Public ReadOnly Folder As String
+    Private ReadOnly OldFolder As String = Environment.CurrentDirectory
+    Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "usbremove-" & Guid.NewGuid().ToString("N"))
+    Public ReadOnly MstFolder As String = Root & "/mst/"
+    Public ReadOnly InfFolder As String = Root & "/inf/"
 
     Public Sub New(Optional ByVal installed As Boolean = True)
-        Folder = Path.Combine(Path.GetTempPath(), "mst-" & Guid.NewGuid().ToString("N")) & "/"
-        Directory.CreateDirectory(Folder)
+        Directory.CreateDirectory(MstFolder)
+        Directory.CreateDirectory(InfFolder)
+        Environment.CurrentDirectory = InfFolder
+        Environment.SetEnvironmentVariable("STANDIN_LOG", Root & "/standin.log")
         Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(KeyPath)
             OldValue = key.GetValue("")
             If installed Then
-                File.WriteAllText(Folder & "MST.exe", "")
-                key.SetValue("", """" & Folder & "MST.exe"" ""%1""")
+                File.WriteAllText(MstFolder & "MST.exe", "")
+                key.SetValue("", """" & MstFolder & "MST.exe"" ""%1""")
             Else
                 key.SetValue("", "")
             End If
         End Using
     End Sub
 
+    ''' <summary>The calls that the stand-ins recorded, a line each.</summary>
+    Public Function Calls() As String()
+        Dim log As String = Root & "/standin.log"
+        Return If(File.Exists(log), File.ReadAllLines(log), New String() {})
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(KeyPath)
             If OldValue Is Nothing Then key.DeleteValue("", False) Else key.SetValue("", OldValue)
         End Using
-        Directory.Delete(Folder, True)
+        Environment.CurrentDirectory = OldFolder
+        Directory.Delete(Root, True)
     End Sub
 
 End Class
