@@ -24,6 +24,24 @@ Public Class HelpTests
     End Sub
 
     <Fact>
+    Public Sub J11_LaunchDeviceManagerAsksTheShellToOpenIt()
+        Using machine As New Machine(), help As New frmHelp()
+            help.Show()
+            Wizard.Click(help.bttnDeviceManager)
+            Assert.Equal(New String() {"shell32 ShellExecute OPEN devmgmt.msc "}, machine.Calls())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J12_RescanCallsTheLibrarysRemoveDriver()
+        Using machine As New Machine(), help As New frmHelp()
+            help.Show()
+            Wizard.Click(help.Button1)
+            Assert.Equal(New String() {"LorvivelUsbLib RemoveDriver"}, machine.Calls())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J10_WithoutHelpTxtSaysTheFileIsMissing()
         Dim helpFile As String = Path.Combine(Application.StartupPath, "Help.txt")
         File.Move(helpFile, helpFile & ".away")

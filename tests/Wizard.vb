@@ -89,8 +89,9 @@ End Class
 
 ''' <summary>
 ''' A machine for the wizard: MST.exe in a new folder that HKCR Applications\MST.exe\shell\open\command
-''' names (with installed False, MST is nowhere), a new INF folder as the current folder, and a new
-''' STANDIN_LOG file for the stand-ins' calls. Dispose puts the registry value and the folder back.
+''' names (with installed False, MST is nowhere), a new INF folder as the current folder, a new
+''' USB_DEVICES file for the attached devices (none at first) and a new STANDIN_LOG file for the
+''' stand-ins' calls. Dispose puts the registry value and the folder back.
 ''' </summary>
 Public Class Machine
     Implements IDisposable
@@ -107,6 +108,7 @@ Public Class Machine
         Directory.CreateDirectory(InfFolder)
         Environment.CurrentDirectory = InfFolder
         Environment.SetEnvironmentVariable("STANDIN_LOG", Root & "/standin.log")
+        Environment.SetEnvironmentVariable("USB_DEVICES", Root & "/devices.txt")
         Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(KeyPath)
             OldValue = key.GetValue("")
             If installed Then
@@ -116,6 +118,11 @@ Public Class Machine
                 key.SetValue("", "")
             End If
         End Using
+    End Sub
+
+    ''' <summary>Attaches the devices, a line "ID: description" each.</summary>
+    Public Sub Attach(ByVal ParamArray devices() As String)
+        File.WriteAllLines(Root & "/devices.txt", devices)
     End Sub
 
     ''' <summary>The calls that the stand-ins recorded, a line each.</summary>

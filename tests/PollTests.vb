@@ -1,0 +1,103 @@
+Public Class PollTests
+
+    Private Const CurrentDriver As String = "USB\VID_0B5B&PID_6410\6&1F2E3D4C&0&2: Rendalor Master Series Instrument, ver C"
+    Private Const OldDriver As String = "USB\VID_0B5B&PID_6410\6&1F2E3D4C&0&2: Rendalor Master Series Instrument, ver B"
+    Private Const OtherDevice As String = "USB\VID_046D&PID_C077\5&2B1E4C&0&1: USB Input Device"
+
+    <Theory>
+    <InlineData(CurrentDriver, "Current USB driver version is active.")>
+    <InlineData(OldDriver, "USB driver is out of date.")>
+    <InlineData(OtherDevice, "No Rendalor USB driver is active.")>
+    <InlineData(Nothing, "Rendalor USB driver not found.")>
+    Public Sub J8_StatusLineFollowsTheAttachedDevices(ByVal device As String, ByVal status As String)
+        Dim path As String = Environment.GetEnvironmentVariable("PATH")
+        Using machine As New Machine(), boxes As New MessageBoxes()
+            If device Is Nothing Then
+                ' Without cmd.exe on the PATH the request fails.
+                Environment.SetEnvironmentVariable("PATH", String.Join(IO.Path.PathSeparator, path.Split(IO.Path.PathSeparator).Where(Function(folder) Not File.Exists(IO.Path.Combine(folder, "cmd.exe")))))
+            Else
+                machine.Attach(device)
+            End If
+            Dim f As frmUSBRemoval = Wizard.Start()
+            Try
+                Assert.True(Wizard.WaitFor(Function() f.lblCurrent.Text = status), f.lblCurrent.Text)
+            Finally
+                f.Dispose()
+                Environment.SetEnvironmentVariable("PATH", path)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J8_OnPage4TheCurrentDriverCompletesTheInstallationOnce()
+        Using machine As New Machine(), boxes As New MessageBoxes()
+            machine.Attach(CurrentDriver)
+            Dim f As frmUSBRemoval = Wizard.Start()
+            Try
+                For page As Integer = 2 To 4
+                    Wizard.Click(f.lblNext)
+                Next
+                Assert.True(Wizard.WaitFor(Function() f.lblInstructions.Text.StartsWith("The latest driver is installed and ready to use.")))
+                Assert.Equal(Color.DarkGreen, f.lblInstructions.ForeColor)
+                Assert.True(f.lblInstructions.Font.Bold)
+                Assert.True(f.pctrUSBInstall.Visible)
+                Assert.False(f.panelContinueAnyway.Visible)
+                ' A second poll finds the same driver and does not tell again.
+                Wizard.WaitFor(Function() False, 5)
+                Assert.Equal("Windows Device Installation, Driver Installation Complete.", boxes.Captions())
+            Finally
+                f.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub J9_CancelOnPages1To3AsksBeforeClosing(ByVal yes As Boolean)
+        Using machine As New Machine(), boxes As New MessageBoxes()
+            boxes.Answer("Cancel Installation", If(yes, DialogResult.Yes, DialogResult.No))
+            Dim f As frmUSBRemoval = Wizard.Start()
+            Try
+                Wizard.Click(f.lblCancel)
+                Assert.Equal("Cancel Installation", boxes.Captions())
+                Assert.Equal(yes, Wizard.WaitFor(Function() f.IsDisposed, 2))
+            Finally
+                f.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    ' The answers are given by name: the test runner drops cases whose data is a Windows Forms enum.
+    <Theory>
+    <InlineData(CurrentDriver, "Current USB driver version is active.", "", "OK", True)>
+    <InlineData(OtherDevice, "No Rendalor USB driver is active.", "Incomplete Installation", "Yes", False)>
+    <InlineData(OtherDevice, "No Rendalor USB driver is active.", "Incomplete Installation", "No", True)>
+    <InlineData(OtherDevice, "No Rendalor USB driver is active.", "Incomplete Installation", "Cancel", False)>
+    <InlineData(OldDriver, "USB driver is out of date.", "Installation Failure", "Yes", True)>
+    Public Sub J9_CloseOnPage4FollowsTheDriverState(ByVal device As String, ByVal status As String, ByVal caption As String, ByVal answer As String, ByVal closes As Boolean)
+        Using machine As New Machine(), boxes As New MessageBoxes()
+            machine.Attach(device)
+            boxes.Answer(caption, CType([Enum].Parse(GetType(DialogResult), answer), DialogResult))
+            Dim f As frmUSBRemoval = Wizard.Start()
+            Try
+                For page As Integer = 2 To 4
+                    Wizard.Click(f.lblNext)
+                Next
+                Assert.True(Wizard.WaitFor(Function() f.lblCurrent.Text = status))
+                Dim before As Integer = boxes.Shown.Count
+                Wizard.Click(f.lblCancel)
+                Assert.Equal(If(caption = "", 0, 1), boxes.Shown.Count - before)
+                If caption <> "" Then Assert.StartsWith(caption & ":", boxes.Shown.Last())
+                Assert.Equal(closes, Wizard.WaitFor(Function() f.IsDisposed, 2))
+                ' Yes to the incomplete installation opens the help window.
+                Dim help As frmHelp = Wizard.OpenForm(Of frmHelp)()
+                Assert.Equal(answer = "Yes" AndAlso caption = "Incomplete Installation", help IsNot Nothing)
+                If help IsNot Nothing Then help.Dispose()
+            Finally
+                f.Dispose()
+            End Try
+        End Using
+    End Sub
+
+End Class
