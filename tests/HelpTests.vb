@@ -3,8 +3,7 @@ Public Class HelpTests
     <Fact>
     Public Sub J10_HelpLinkShowsHelpTextAndSwapsPictures()
         Using machine As New Machine(), boxes As New MessageBoxes()
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
+            Using f As frmUSBRemoval = Wizard.Start()
                 Wizard.Click(f.lblHelp)
                 Dim help As frmHelp = Wizard.OpenForm(Of frmHelp)()
                 Assert.Equal(File.ReadAllText(Path.Combine(Application.StartupPath, "Help.txt")), help.txtHelpText.Text)
@@ -17,9 +16,7 @@ Public Class HelpTests
                 Assert.NotSame(correct, help.pctrDeviceManager.Image)
                 Wizard.Click(help.bttnClose)
                 Assert.True(Wizard.WaitFor(Function() Wizard.OpenForm(Of frmHelp)() Is Nothing))
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 

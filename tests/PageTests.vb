@@ -1,12 +1,5 @@
 Public Class PageTests
 
-    Private Shared Sub GoToPage(ByVal f As frmUSBRemoval, ByVal page As Integer)
-        For i As Integer = 2 To page
-            Wizard.Click(f.lblNext)
-        Next
-        Assert.Equal("Page " & page, f.lblPage.Text)
-    End Sub
-
     Private Shared Function FromProgramFolder(ByVal name As String) As Byte()
         Return File.ReadAllBytes(Path.Combine(Application.StartupPath, name))
     End Function
@@ -25,9 +18,8 @@ Public Class PageTests
                 Directory.CreateDirectory(Path.GetDirectoryName(remoteLibrary))
                 File.WriteAllText(remoteLibrary, "old")
             End If
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
-                GoToPage(f, 2)
+            Using f As frmUSBRemoval = Wizard.Start()
+                Wizard.GoToPage(f, 2)
                 Assert.StartsWith("You are now ready to copy the new driver files.", f.lblInstructions.Text)
                 Assert.Equal(New String() {"oem8.inf", "oem9.inf"}, Directory.GetFiles(machine.InfFolder).Select(Function(p) Path.GetFileName(p)).OrderBy(Function(n) n))
                 For Each name As String In New String() {"AnrMstr.sys", "nrendalor.sys", "PepsiUsbLib.dll"}
@@ -36,18 +28,15 @@ Public Class PageTests
                 Assert.Equal(remoteAccessTool, File.Exists(remoteLibrary))
                 If remoteAccessTool Then Assert.Equal(FromProgramFolder("PepsiUsbLib.dll"), File.ReadAllBytes(remoteLibrary))
                 Assert.Equal(New String() {"PepsiUsbLib RemoveDriver2"}, machine.Calls())
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 
     <Fact>
     Public Sub J4_Page3InstallsTheDriverFromTheProgramFolder()
         Using machine As New Machine(), boxes As New MessageBoxes()
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
-                GoToPage(f, 3)
+            Using f As frmUSBRemoval = Wizard.Start()
+                Wizard.GoToPage(f, 3)
                 Assert.True(f.panelContinueAnyway.Visible)
                 Assert.False(f.pctrUSBInstall.Visible)
                 Assert.Equal("PepsiUsbLib InstallDriver " & Application.StartupPath & "\AnrMstr.inf " & Application.StartupPath, machine.Calls().Last())
@@ -55,18 +44,15 @@ Public Class PageTests
                 Assert.True(attach >= 0)
                 f.lblInstructions.Select(attach, 6)
                 Assert.Equal(FontStyle.Bold Or FontStyle.Underline, f.lblInstructions.SelectionFont.Style)
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 
     <Fact>
     Public Sub J5_Page4ScansForTheInstrument()
         Using machine As New Machine(), boxes As New MessageBoxes()
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
-                GoToPage(f, 4)
+            Using f As frmUSBRemoval = Wizard.Start()
+                Wizard.GoToPage(f, 4)
                 Assert.Equal("Windows Device Installation", boxes.Captions())
                 Assert.Contains("Scanning for your instrument...", f.lblInstructions.Text)
                 Assert.Equal("PepsiUsbLib RemoveDriver", machine.Calls().Last())
@@ -74,27 +60,22 @@ Public Class PageTests
                 Assert.False(f.lblNext.Visible)
                 Assert.True(f.lblCancel.Visible)
                 Assert.Equal("Close", f.lblCancel.Text)
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 
     <Fact>
     Public Sub J6_BackGoesFrom4To3ThenStraightTo1WithoutRunningAStep()
         Using machine As New Machine(), boxes As New MessageBoxes()
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
-                GoToPage(f, 4)
+            Using f As frmUSBRemoval = Wizard.Start()
+                Wizard.GoToPage(f, 4)
                 Dim calls As Integer = machine.Calls().Length
                 Wizard.Click(f.lblBack)
                 Assert.Equal("Page 3", f.lblPage.Text)
                 Wizard.Click(f.lblBack)
                 Assert.Equal("Page 1", f.lblPage.Text)
                 Assert.Equal(calls, machine.Calls().Length)
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 
@@ -102,8 +83,7 @@ Public Class PageTests
     Public Sub J7_CtrlNextShowsTheNextPageWithoutItsStep()
         Using machine As New Machine(), boxes As New MessageBoxes()
             File.WriteAllText(machine.InfFolder & "oem7.inf", "[Strings]" & vbCrLf & "Desc=""Rendalor Master Series Instrument""")
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
+            Using f As frmUSBRemoval = Wizard.Start()
                 Wizard.Keyboard("keydown Control_L")
                 Try
                     Wizard.Click(f.lblNext)
@@ -113,9 +93,7 @@ Public Class PageTests
                 Assert.Equal("Page 2", f.lblPage.Text)
                 Assert.True(File.Exists(machine.InfFolder & "oem7.inf"))
                 Assert.Empty(machine.Calls())
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 

@@ -18,11 +18,11 @@ Public Class PollTests
             Else
                 machine.Attach(device)
             End If
-            Dim f As frmUSBRemoval = Wizard.Start()
             Try
-                Assert.True(Wizard.WaitFor(Function() f.lblCurrent.Text = status), f.lblCurrent.Text)
+                Using f As frmUSBRemoval = Wizard.Start()
+                    Assert.True(Wizard.WaitFor(Function() f.lblCurrent.Text = status), f.lblCurrent.Text)
+                End Using
             Finally
-                f.Dispose()
                 Environment.SetEnvironmentVariable("PATH", path)
             End Try
         End Using
@@ -32,11 +32,8 @@ Public Class PollTests
     Public Sub J8_OnPage4TheCurrentDriverCompletesTheInstallationOnce()
         Using machine As New Machine(), boxes As New MessageBoxes()
             machine.Attach(CurrentDriver)
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
-                For page As Integer = 2 To 4
-                    Wizard.Click(f.lblNext)
-                Next
+            Using f As frmUSBRemoval = Wizard.Start()
+                Wizard.GoToPage(f, 4)
                 Assert.True(Wizard.WaitFor(Function() f.lblInstructions.Text.StartsWith("The latest driver is installed and ready to use.")))
                 Assert.Equal(Color.DarkGreen, f.lblInstructions.ForeColor)
                 Assert.True(f.lblInstructions.Font.Bold)
@@ -45,9 +42,7 @@ Public Class PollTests
                 ' A second poll finds the same driver and does not tell again.
                 Wizard.WaitFor(Function() False, 5)
                 Assert.Equal("Windows Device Installation, Driver Installation Complete.", boxes.Captions())
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 
@@ -57,14 +52,11 @@ Public Class PollTests
     Public Sub J9_CancelOnPages1To3AsksBeforeClosing(ByVal yes As Boolean)
         Using machine As New Machine(), boxes As New MessageBoxes()
             boxes.Answer("Cancel Installation", If(yes, DialogResult.Yes, DialogResult.No))
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
+            Using f As frmUSBRemoval = Wizard.Start()
                 Wizard.Click(f.lblCancel)
                 Assert.Equal("Cancel Installation", boxes.Captions())
                 Assert.Equal(yes, Wizard.WaitFor(Function() f.IsDisposed, 2))
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 
@@ -79,11 +71,8 @@ Public Class PollTests
         Using machine As New Machine(), boxes As New MessageBoxes()
             machine.Attach(device)
             boxes.Answer(caption, CType([Enum].Parse(GetType(DialogResult), answer), DialogResult))
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
-                For page As Integer = 2 To 4
-                    Wizard.Click(f.lblNext)
-                Next
+            Using f As frmUSBRemoval = Wizard.Start()
+                Wizard.GoToPage(f, 4)
                 Assert.True(Wizard.WaitFor(Function() f.lblCurrent.Text = status))
                 Dim before As Integer = boxes.Shown.Count
                 Wizard.Click(f.lblCancel)
@@ -94,9 +83,7 @@ Public Class PollTests
                 Dim help As frmHelp = Wizard.OpenForm(Of frmHelp)()
                 Assert.Equal(answer = "Yes" AndAlso caption = "Incomplete Installation", help IsNot Nothing)
                 If help IsNot Nothing Then help.Dispose()
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 

@@ -3,17 +3,14 @@ Public Class StartTests
     <Fact>
     Public Sub J1_FindsMstThroughTheRegistryAndShowsPage1()
         Using machine As New Machine(), boxes As New MessageBoxes()
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
+            Using f As frmUSBRemoval = Wizard.Start()
                 Assert.Equal("", boxes.Captions())
                 Assert.Equal(machine.MstFolder, f.lblMSTPath.Text)
                 Assert.Equal("Page 1", f.lblPage.Text)
                 Assert.StartsWith("This program will guide you through the installation", f.lblInstructions.Text)
                 Assert.Equal(20, f.Top)
                 Assert.Equal((Screen.PrimaryScreen.WorkingArea.Width - f.Width) / 2, f.Left, 0.5)
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 
@@ -21,15 +18,12 @@ Public Class StartTests
     Public Sub J1_WithoutMstCancelClosesTheWizard()
         Using machine As New Machine(installed:=False), boxes As New MessageBoxes()
             boxes.Answer("Application folder not found", DialogResult.Cancel)
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
+            Using f As frmUSBRemoval = Wizard.Start()
                 Assert.Equal("Application folder not found, MST not found", boxes.Captions())
                 Assert.Contains("You must install Master Software Tools", boxes.Shown(1))
                 Assert.True(Wizard.WaitFor(Function() Not f.Visible))
                 Assert.Equal("Master Software Tools installation not found.", f.lblMSTPath.Text)
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 
@@ -39,28 +33,22 @@ Public Class StartTests
     <InlineData("2 6 0 6000 0", "Unsupported OS: Rendalor USB Driver Installation Warning:" & vbCrLf & vbCrLf & "Target OS:  (Build 6000)")>
     Public Sub J2_WarnsOnOldServicePacksAndUnsupportedSystems(ByVal windowsVersion As String, ByVal warning As String)
         Using machine As New Machine(), boxes As New MessageBoxes()
-            Dim f As frmUSBRemoval = Wizard.Start(windowsVersion)
-            Try
+            Using f As frmUSBRemoval = Wizard.Start(windowsVersion)
                 Assert.Equal(If(warning = "", 0, 1), boxes.Shown.Count)
                 If warning <> "" Then Assert.StartsWith(warning, boxes.Shown(0))
                 Assert.Equal("Page 1", f.lblPage.Text)
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 
     <Fact>
     Public Sub J13_HelpRequestedShowsItsMessage()
         Using machine As New Machine(), boxes As New MessageBoxes()
-            Dim f As frmUSBRemoval = Wizard.Start()
-            Try
+            Using f As frmUSBRemoval = Wizard.Start()
                 ' What Windows sends the focused window on F1.
                 Wizard.Raise(f, "OnHelpRequested", New HelpEventArgs(Control.MousePosition))
                 Assert.Equal("USBremove: Help Requested", Assert.Single(boxes.Shown))
-            Finally
-                f.Dispose()
-            End Try
+            End Using
         End Using
     End Sub
 

@@ -17,6 +17,14 @@ Module Wizard
         Return f
     End Function
 
+    ''' <summary>Goes forward from page 1 to the page, running each page's step.</summary>
+    Public Sub GoToPage(ByVal f As frmUSBRemoval, ByVal page As Integer)
+        For i As Integer = 2 To page
+            Click(f.lblNext)
+        Next
+        Assert.Equal("Page " & page, f.lblPage.Text)
+    End Sub
+
     ''' <summary>Clicks a control; a link label also raises LinkClicked, as a click on its link does.</summary>
     Public Sub Click(ByVal c As Control)
         Raise(c, "OnClick", EventArgs.Empty)
