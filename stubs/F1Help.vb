@@ -16,13 +16,14 @@ Friend Class F1Help
     Implements IMessageFilter
 
     Private Const WM_KEYDOWN As Integer = &H100
+    Private Shared ReadOnly RaiseHelpRequested As System.Reflection.MethodInfo = GetType(Control).GetMethod("OnHelpRequested", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
 
     Public Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
         If m.Msg = WM_KEYDOWN AndAlso m.WParam.ToInt32() = Keys.F1 Then
             Dim help As New HelpEventArgs(Control.MousePosition)
             Dim target As Control = Control.FromChildHandle(m.HWnd)
             Do While target IsNot Nothing AndAlso Not help.Handled
-                GetType(Control).GetMethod("OnHelpRequested", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance).Invoke(target, New Object() {help})
+                RaiseHelpRequested.Invoke(target, New Object() {help})
                 target = target.Parent
             Loop
         End If

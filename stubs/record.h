@@ -8,12 +8,13 @@ static void record(const char *format, ...)
 {
     const char *name = getenv("STANDIN_LOG");
     FILE *log = name != NULL ? fopen(name, "a") : NULL;
+    FILE *out = log != NULL ? log : stderr;
     va_list args;
 
     va_start(args, format);
-    vfprintf(log != NULL ? log : stderr, format, args);
+    vfprintf(out, format, args);
     va_end(args);
-    fputc('\n', log != NULL ? log : stderr);
+    fputc('\n', out);
     if (log != NULL)
         fclose(log);
 }

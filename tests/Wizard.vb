@@ -110,13 +110,15 @@ Public Class Machine
     Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "usbremove-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly MstFolder As String = Root & "/mst/"
     Public ReadOnly InfFolder As String = Root & "/inf/"
+    Private ReadOnly DevicesFile As String = Root & "/devices.txt"
+    Private ReadOnly LogFile As String = Root & "/standin.log"
 
     Public Sub New(Optional ByVal installed As Boolean = True)
         Directory.CreateDirectory(MstFolder)
         Directory.CreateDirectory(InfFolder)
         Environment.CurrentDirectory = InfFolder
-        Environment.SetEnvironmentVariable("STANDIN_LOG", Root & "/standin.log")
-        Environment.SetEnvironmentVariable("USB_DEVICES", Root & "/devices.txt")
+        Environment.SetEnvironmentVariable("STANDIN_LOG", LogFile)
+        Environment.SetEnvironmentVariable("USB_DEVICES", DevicesFile)
         Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(KeyPath)
             OldValue = key.GetValue("")
             If installed Then
@@ -130,13 +132,12 @@ Public Class Machine
 
     ''' <summary>Attaches the devices, a line "ID: description" each.</summary>
     Public Sub Attach(ByVal ParamArray devices() As String)
-        File.WriteAllLines(Root & "/devices.txt", devices)
+        File.WriteAllLines(DevicesFile, devices)
     End Sub
 
     ''' <summary>The calls that the stand-ins recorded, a line each.</summary>
     Public Function Calls() As String()
-        Dim log As String = Root & "/standin.log"
-        Return If(File.Exists(log), File.ReadAllLines(log), New String() {})
+        Return If(File.Exists(LogFile), File.ReadAllLines(LogFile), New String() {})
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
