@@ -90,6 +90,8 @@ Public Class frmHelp
         pctrStream = Me.GetType().Assembly.GetManifestResourceStream("USBremove.BadInstall.bmp")
         Dim pctrImage As Bitmap = New Bitmap(pctrStream)
 
+        ' The picture it replaces is released here; nothing else holds it.
+        Me.pctrDeviceManager.Image.Dispose()
         Me.pctrDeviceManager.Image = pctrImage
 
     End Sub
@@ -102,6 +104,8 @@ Public Class frmHelp
         pctrStream = Me.GetType().Assembly.GetManifestResourceStream("USBremove.GoodInstall.bmp")
         Dim pctrImage As Bitmap = New Bitmap(pctrStream)
 
+        ' The picture it replaces is released here; nothing else holds it.
+        Me.pctrDeviceManager.Image.Dispose()
         Me.pctrDeviceManager.Image = pctrImage
 
     End Sub

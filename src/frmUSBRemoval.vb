@@ -59,7 +59,7 @@ Public Class frmUSBRemoval
     ''' <summary>
     ''' DriverState is -1 when the DevCon request failed, 0 when an out-of-date driver is active
     ''' (also the starting value), 1 when no instrument is found and 2 when the current driver is
-    ''' active. lblCancel on page 4 branches on it.
+    ''' active. lblCancel on page 4 branches on it, asking about -1 as about 1.
     ''' </summary>
     Private DriverState As Integer = 0
 #End Region
@@ -277,13 +277,16 @@ Public Class frmUSBRemoval
             ' Creating the key first means the open below finds it even where it was absent. The
             ' default value then reads as "", and MSTFolder stays empty.
             Dim MrMSTkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(KeyPath)
+            MrMSTkey.Close()
             MrMSTkey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(KeyPath)
             MSTFolder = MrMSTkey.GetValue("", "")
             If MSTFolder.Length > 0 Then
                 ' A command like "C:\Tools\MST.exe" "%1" (quoted) becomes C:\Tools\MST.exe %1, and
-                ' is then cut before "MST.exe" to "C:\Tools\".
+                ' is then cut before "MST.exe", in any letter case, to "C:\Tools\". A command that
+                ' names no MST.exe is kept whole, and the check below then asks the user.
                 MSTFolder = MSTFolder.Replace("""", "")
-                MSTFolder = MSTFolder.Substring(0, MSTFolder.IndexOf("MST.exe")).Trim()
+                i = MSTFolder.IndexOf("MST.exe", StringComparison.OrdinalIgnoreCase)
+                If i > -1 Then MSTFolder = MSTFolder.Substring(0, i).Trim()
             End If
             MrMSTkey.Close()
         End If
@@ -407,7 +410,7 @@ Public Class frmUSBRemoval
                 ' Shortening the interval makes the next tick, which disposes the form, arrive
                 ' within about half a second instead of up to 4 s.
                 Timer1.Interval = 500
-            ElseIf DriverState = 1 Then
+            ElseIf Math.Abs(DriverState) = 1 Then
                 Dim s As String = "The new Rendalor USB driver installation is not complete." & vbCrLf & vbCrLf
                 s &= "This may have several causes." & vbCrLf
                 s &= "    1.  You have not attached a supported instrument." & vbCrLf
@@ -447,9 +450,7 @@ Public Class frmUSBRemoval
                 End If
             End If
         Else
-            ' Question (32) plus Critical (16) sums to 48, which is the Exclamation icon value.
-            ' The box therefore shows neither the question nor the critical icon.
-            If MsgBoxResult.Yes = MsgBox("Installation is not complete.  Are you sure you want to exit.?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.Critical, "Cancel Installation") Then
+            If MsgBoxResult.Yes = MsgBox("Installation is not complete.  Are you sure you want to exit.?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Cancel Installation") Then
                 CloseMeNow = True
                 Timer1.Interval = 500
             End If

@@ -10,21 +10,12 @@ Public Class PollTests
     <InlineData(OtherDevice, "No Rendalor USB driver is active.")>
     <InlineData(Nothing, "Rendalor USB driver not found.")>
     Public Sub J8_StatusLineFollowsTheAttachedDevices(ByVal device As String, ByVal status As String)
-        Dim path As String = Environment.GetEnvironmentVariable("PATH")
         Using machine As New Machine(), boxes As New MessageBoxes()
-            If device Is Nothing Then
-                ' Without cmd.exe on the PATH the request fails.
-                Environment.SetEnvironmentVariable("PATH", String.Join(IO.Path.PathSeparator, path.Split(IO.Path.PathSeparator).Where(Function(folder) Not File.Exists(IO.Path.Combine(folder, "cmd.exe")))))
-            Else
-                machine.Attach(device)
-            End If
-            Try
-                Using f As frmUSBRemoval = Wizard.Start()
-                    Assert.True(Wizard.WaitFor(Function() f.lblCurrent.Text = status), f.lblCurrent.Text)
-                End Using
-            Finally
-                Environment.SetEnvironmentVariable("PATH", path)
-            End Try
+            ' Without a device, the request fails.
+            If device Is Nothing Then machine.RemoveCmd() Else machine.Attach(device)
+            Using f As frmUSBRemoval = Wizard.Start()
+                Assert.True(Wizard.WaitFor(Function() f.lblCurrent.Text = status), f.lblCurrent.Text)
+            End Using
         End Using
     End Sub
 
@@ -67,9 +58,11 @@ Public Class PollTests
     <InlineData(OtherDevice, "No Rendalor USB driver is active.", "Incomplete Installation", "No", True)>
     <InlineData(OtherDevice, "No Rendalor USB driver is active.", "Incomplete Installation", "Cancel", False)>
     <InlineData(OldDriver, "USB driver is out of date.", "Installation Failure", "Yes", True)>
+    <InlineData(Nothing, "Rendalor USB driver not found.", "Incomplete Installation", "No", True)>
     Public Sub J9_CloseOnPage4FollowsTheDriverState(ByVal device As String, ByVal status As String, ByVal caption As String, ByVal answer As String, ByVal closes As Boolean)
         Using machine As New Machine(), boxes As New MessageBoxes()
-            machine.Attach(device)
+            ' Without a device, the request fails.
+            If device Is Nothing Then machine.RemoveCmd() Else machine.Attach(device)
             boxes.Answer(caption, CType([Enum].Parse(GetType(DialogResult), answer), DialogResult))
             Using f As frmUSBRemoval = Wizard.Start()
                 Wizard.GoToPage(f, 4)

@@ -1,8 +1,10 @@
 Public Class StartTests
 
-    <Fact>
-    Public Sub J1_FindsMstThroughTheRegistryAndShowsPage1()
-        Using machine As New Machine(), boxes As New MessageBoxes()
+    <Theory>
+    <InlineData("MST.exe")>
+    <InlineData("mst.exe")>
+    Public Sub J1_FindsMstThroughTheRegistryAndShowsPage1(ByVal registered As String)
+        Using machine As New Machine(registered:=registered), boxes As New MessageBoxes()
             Using f As frmUSBRemoval = Wizard.Start()
                 Assert.Equal("", boxes.Captions())
                 Assert.Equal(machine.MstFolder, f.lblMSTPath.Text)

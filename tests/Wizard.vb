@@ -99,7 +99,7 @@ End Class
 ''' A machine for the wizard: MST.exe in a new folder that HKCR Applications\MST.exe\shell\open\command
 ''' names (with installed False, MST is nowhere), a new INF folder as the current folder, a new
 ''' USB_DEVICES file for the attached devices (none at first) and a new STANDIN_LOG file for the
-''' stand-ins' calls. Dispose puts the registry value and the folder back.
+''' stand-ins' calls. Dispose puts the registry value, the folder and the PATH back.
 ''' </summary>
 Public Class Machine
     Implements IDisposable
@@ -107,13 +107,15 @@ Public Class Machine
     Private Const KeyPath As String = "Applications\MST.exe\shell\open\command"
     Private ReadOnly OldValue As Object
     Private ReadOnly OldFolder As String = Environment.CurrentDirectory
+    Private ReadOnly OldPath As String = Environment.GetEnvironmentVariable("PATH")
     Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "usbremove-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly MstFolder As String = Root & "/mst/"
     Public ReadOnly InfFolder As String = Root & "/inf/"
     Private ReadOnly DevicesFile As String = Root & "/devices.txt"
     Private ReadOnly LogFile As String = Root & "/standin.log"
 
-    Public Sub New(Optional ByVal installed As Boolean = True)
+    ''' <param name="registered">How the registry command names MST.exe.</param>
+    Public Sub New(Optional ByVal installed As Boolean = True, Optional ByVal registered As String = "MST.exe")
         Directory.CreateDirectory(MstFolder)
         Directory.CreateDirectory(InfFolder)
         Environment.CurrentDirectory = InfFolder
@@ -123,7 +125,7 @@ Public Class Machine
             OldValue = key.GetValue("")
             If installed Then
                 File.WriteAllText(MstFolder & "MST.exe", "")
-                key.SetValue("", """" & MstFolder & "MST.exe"" ""%1""")
+                key.SetValue("", """" & MstFolder & registered & """ ""%1""")
             Else
                 key.SetValue("", "")
             End If
@@ -133,6 +135,11 @@ Public Class Machine
     ''' <summary>Attaches the devices, a line "ID: description" each.</summary>
     Public Sub Attach(ByVal ParamArray devices() As String)
         File.WriteAllLines(DevicesFile, devices)
+    End Sub
+
+    ''' <summary>Takes cmd.exe off the PATH, so that the driver status requests fail.</summary>
+    Public Sub RemoveCmd()
+        Environment.SetEnvironmentVariable("PATH", String.Join(Path.PathSeparator, OldPath.Split(Path.PathSeparator).Where(Function(folder) Not File.Exists(Path.Combine(folder, "cmd.exe")))))
     End Sub
 
     ''' <summary>The calls that the stand-ins recorded, a line each.</summary>
@@ -145,6 +152,7 @@ Public Class Machine
             If OldValue Is Nothing Then key.DeleteValue("", False) Else key.SetValue("", OldValue)
         End Using
         Environment.CurrentDirectory = OldFolder
+        Environment.SetEnvironmentVariable("PATH", OldPath)
         Directory.Delete(Root, True)
     End Sub
 
