@@ -1,7 +1,7 @@
 Public Class HelpTests
 
     <Fact>
-    Public Sub J10_HelpLinkShowsHelpTextAndSwapsPictures()
+    Public Sub HelpLinkShowsHelpTextAndSwapsPictures()
         Using machine As New Machine(), boxes As New MessageBoxes()
             Using f As frmUSBRemoval = Wizard.Start()
                 Wizard.Click(f.lblHelp)
@@ -21,7 +21,7 @@ Public Class HelpTests
     End Sub
 
     <Fact>
-    Public Sub J11_LaunchDeviceManagerAsksTheShellToOpenIt()
+    Public Sub LaunchDeviceManagerAsksTheShellToOpenIt()
         Using machine As New Machine(), help As New frmHelp()
             help.Show()
             Wizard.Click(help.bttnDeviceManager)
@@ -30,7 +30,7 @@ Public Class HelpTests
     End Sub
 
     <Fact>
-    Public Sub J12_RescanCallsTheLibrarysRemoveDriver()
+    Public Sub RescanCallsTheLibrarysRemoveDriver()
         Using machine As New Machine(), help As New frmHelp()
             help.Show()
             Wizard.Click(help.Button1)
@@ -39,7 +39,7 @@ Public Class HelpTests
     End Sub
 
     <Fact>
-    Public Sub J10_WithoutHelpTxtSaysTheFileIsMissing()
+    Public Sub WithoutHelpTxtSaysTheFileIsMissing()
         Dim helpFile As String = Path.Combine(Application.StartupPath, "Help.txt")
         File.Move(helpFile, helpFile & ".away")
         Try

@@ -7,7 +7,7 @@ Public Class PageTests
     <Theory>
     <InlineData(True)>
     <InlineData(False)>
-    Public Sub J3_Page2RemovesTheOldInfFilesAndCopiesTheDriverFiles(ByVal remoteAccessTool As Boolean)
+    Public Sub Page2RemovesTheOldInfFilesAndCopiesTheDriverFiles(ByVal remoteAccessTool As Boolean)
         Using machine As New Machine(), boxes As New MessageBoxes()
             File.WriteAllText(machine.InfFolder & "oem7.inf", "[Strings]" & vbCrLf & "Desc=""Rendalor Master Series Instrument""")
             File.WriteAllText(machine.InfFolder & "oem7.pnf", "")
@@ -33,7 +33,7 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub J4_Page3InstallsTheDriverFromTheProgramFolder()
+    Public Sub Page3InstallsTheDriverFromTheProgramFolder()
         Using machine As New Machine(), boxes As New MessageBoxes()
             Using f As frmUSBRemoval = Wizard.Start()
                 Wizard.GoToPage(f, 3)
@@ -49,7 +49,7 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub J5_Page4ScansForTheInstrument()
+    Public Sub Page4ScansForTheInstrument()
         Using machine As New Machine(), boxes As New MessageBoxes()
             Using f As frmUSBRemoval = Wizard.Start()
                 Wizard.GoToPage(f, 4)
@@ -65,7 +65,7 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub J6_BackGoesFrom4To3ThenStraightTo1WithoutRunningAStep()
+    Public Sub BackGoesFrom4To3ThenStraightTo1WithoutRunningAStep()
         Using machine As New Machine(), boxes As New MessageBoxes()
             Using f As frmUSBRemoval = Wizard.Start()
                 Wizard.GoToPage(f, 4)
@@ -80,7 +80,7 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub J7_CtrlNextShowsTheNextPageWithoutItsStep()
+    Public Sub CtrlNextShowsTheNextPageWithoutItsStep()
         Using machine As New Machine(), boxes As New MessageBoxes()
             File.WriteAllText(machine.InfFolder & "oem7.inf", "[Strings]" & vbCrLf & "Desc=""Rendalor Master Series Instrument""")
             Using f As frmUSBRemoval = Wizard.Start()

@@ -9,7 +9,7 @@ Public Class PollTests
     <InlineData(OldDriver, "USB driver is out of date.")>
     <InlineData(OtherDevice, "No Rendalor USB driver is active.")>
     <InlineData(Nothing, "Rendalor USB driver not found.")>
-    Public Sub J8_StatusLineFollowsTheAttachedDevices(ByVal device As String, ByVal status As String)
+    Public Sub StatusLineFollowsTheAttachedDevices(ByVal device As String, ByVal status As String)
         Using machine As New Machine(), boxes As New MessageBoxes()
             ' Without a device, the request fails.
             If device Is Nothing Then machine.RemoveCmd() Else machine.Attach(device)
@@ -20,7 +20,7 @@ Public Class PollTests
     End Sub
 
     <Fact>
-    Public Sub J8_OnPage4TheCurrentDriverCompletesTheInstallationOnce()
+    Public Sub OnPage4TheCurrentDriverCompletesTheInstallationOnce()
         Using machine As New Machine(), boxes As New MessageBoxes()
             machine.Attach(CurrentDriver)
             Using f As frmUSBRemoval = Wizard.Start()
@@ -40,7 +40,7 @@ Public Class PollTests
     <Theory>
     <InlineData(True)>
     <InlineData(False)>
-    Public Sub J9_CancelOnPages1To3AsksBeforeClosing(ByVal yes As Boolean)
+    Public Sub CancelOnPages1To3AsksBeforeClosing(ByVal yes As Boolean)
         Using machine As New Machine(), boxes As New MessageBoxes()
             boxes.Answer("Cancel Installation", If(yes, DialogResult.Yes, DialogResult.No))
             Using f As frmUSBRemoval = Wizard.Start()
@@ -59,7 +59,7 @@ Public Class PollTests
     <InlineData(OtherDevice, "No Rendalor USB driver is active.", "Incomplete Installation", "Cancel", False)>
     <InlineData(OldDriver, "USB driver is out of date.", "Installation Failure", "Yes", True)>
     <InlineData(Nothing, "Rendalor USB driver not found.", "Incomplete Installation", "No", True)>
-    Public Sub J9_CloseOnPage4FollowsTheDriverState(ByVal device As String, ByVal status As String, ByVal caption As String, ByVal answer As String, ByVal closes As Boolean)
+    Public Sub CloseOnPage4FollowsTheDriverState(ByVal device As String, ByVal status As String, ByVal caption As String, ByVal answer As String, ByVal closes As Boolean)
         Using machine As New Machine(), boxes As New MessageBoxes()
             ' Without a device, the request fails.
             If device Is Nothing Then machine.RemoveCmd() Else machine.Attach(device)

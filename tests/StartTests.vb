@@ -3,7 +3,7 @@ Public Class StartTests
     <Theory>
     <InlineData("MST.exe")>
     <InlineData("mst.exe")>
-    Public Sub J1_FindsMstThroughTheRegistryAndShowsPage1(ByVal registered As String)
+    Public Sub FindsMstThroughTheRegistryAndShowsPage1(ByVal registered As String)
         Using machine As New Machine(registered:=registered), boxes As New MessageBoxes()
             Using f As frmUSBRemoval = Wizard.Start()
                 Assert.Equal("", boxes.Captions())
@@ -17,7 +17,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub J1_WithoutMstCancelClosesTheWizard()
+    Public Sub WithoutMstCancelClosesTheWizard()
         Using machine As New Machine(installed:=False), boxes As New MessageBoxes()
             boxes.Answer("Application folder not found", DialogResult.Cancel)
             Using f As frmUSBRemoval = Wizard.Start()
@@ -33,7 +33,7 @@ Public Class StartTests
     <InlineData("2 5 1 2600 2", "")>
     <InlineData("2 5 0 2195 3", "Service Pack Notice: Rendalor USB Driver Installation Warning!" & vbCrLf & vbCrLf & "Target OS: Windows 2K (Build 2195 - Service Pack: 3)")>
     <InlineData("2 6 0 6000 0", "Unsupported OS: Rendalor USB Driver Installation Warning:" & vbCrLf & vbCrLf & "Target OS:  (Build 6000)")>
-    Public Sub J2_WarnsOnOldServicePacksAndUnsupportedSystems(ByVal windowsVersion As String, ByVal warning As String)
+    Public Sub WarnsOnOldServicePacksAndUnsupportedSystems(ByVal windowsVersion As String, ByVal warning As String)
         Using machine As New Machine(), boxes As New MessageBoxes()
             Using f As frmUSBRemoval = Wizard.Start(windowsVersion)
                 Assert.Equal(If(warning = "", 0, 1), boxes.Shown.Count)
@@ -44,7 +44,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub J13_HelpRequestedShowsItsMessage()
+    Public Sub HelpRequestedShowsItsMessage()
         Using machine As New Machine(), boxes As New MessageBoxes()
             Using f As frmUSBRemoval = Wizard.Start()
                 ' What Windows sends the focused window on F1.
