@@ -90,10 +90,10 @@ Public Class frmUSBRemoval
 
     Private Function LibUSB() As Boolean
         Dim Conflict As Boolean = False
-        Dim ServicesToStartAndStop As ServiceController() = ServiceController.GetServices()
+        Dim Services As ServiceController() = ServiceController.GetServices()
 
         Console.WriteLine("Services running on the local computer:")
-        For Each scTemp As ServiceController In ServicesToStartAndStop
+        For Each scTemp As ServiceController In Services
             ' The first service whose name starts with "libusbd" counts as a conflict, and the
             ' search stops there.
             If (scTemp.ServiceName.StartsWith("libusbd")) Then
@@ -237,14 +237,14 @@ Public Class frmUSBRemoval
         FileCopy(SourceFolder & "\PepsiUsbLib.dll", MSTFolder & "PepsiUsbLib.dll")
         FilesExist = FilesExist Or System.IO.File.Exists(MSTFolder & "PepsiUsbLib.dll")
 
-        Dim FILE As String
+        Dim LibraryFile As String
         ' Copy the Library file where it is used
-        FILE = MSTFolder & "Remote Access Tool\PepsiUsbLib.dll"
+        LibraryFile = MSTFolder & "Remote Access Tool\PepsiUsbLib.dll"
         ' The library in this subfolder is only refreshed when a copy already exists there; the
         ' folder is never created.
-        If System.IO.File.Exists(FILE) Then
-            FileCopy(SourceFolder & "\PepsiUsbLib.dll", FILE)
-            FilesExist = FilesExist Or System.IO.File.Exists(FILE)
+        If System.IO.File.Exists(LibraryFile) Then
+            FileCopy(SourceFolder & "\PepsiUsbLib.dll", LibraryFile)
+            FilesExist = FilesExist Or System.IO.File.Exists(LibraryFile)
         End If
 
     End Function
@@ -276,10 +276,10 @@ Public Class frmUSBRemoval
             Dim KeyPath As String = "Applications\MST.exe\shell\open\command"
             ' Creating the key first means the open below finds it even where it was absent. The
             ' default value then reads as "", and MSTFolder stays empty.
-            Dim MrMSTkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(KeyPath)
-            MrMSTkey.Close()
-            MrMSTkey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(KeyPath)
-            MSTFolder = MrMSTkey.GetValue("", "")
+            Dim MSTKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(KeyPath)
+            MSTKey.Close()
+            MSTKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(KeyPath)
+            MSTFolder = MSTKey.GetValue("", "")
             If MSTFolder.Length > 0 Then
                 ' A command like "C:\Tools\MST.exe" "%1" (quoted) becomes C:\Tools\MST.exe %1, and
                 ' is then cut before "MST.exe", in any letter case, to "C:\Tools\". A command that
@@ -288,7 +288,7 @@ Public Class frmUSBRemoval
                 i = MSTFolder.IndexOf("MST.exe", StringComparison.OrdinalIgnoreCase)
                 If i > -1 Then MSTFolder = MSTFolder.Substring(0, i).Trim()
             End If
-            MrMSTkey.Close()
+            MSTKey.Close()
         End If
         ' Checked again so that both the default path and the registry result are tested before
         ' the user is asked.
@@ -333,7 +333,7 @@ Public Class frmUSBRemoval
     '   This function executes a batch file
     Private Function RunBatchFile(ByVal BatFile As String) As Boolean
         Dim MyProcess As New System.Diagnostics.Process
-        Dim ProcessStarted As Boolean = True
+        Dim ProcessFinished As Boolean = True
 
         ' To start a process, we will set the FileName and Arguments property
         'and then call the Start method:
@@ -353,10 +353,10 @@ Public Class frmUSBRemoval
         MyProcess.WaitForExit(60000)
         If Not MyProcess.HasExited Then
             MyProcess.Kill()
-            ProcessStarted = False
+            ProcessFinished = False
         End If
         MyProcess.Close()
-        Return (ProcessStarted)
+        Return (ProcessFinished)
     End Function
 #End Region
 
@@ -458,7 +458,7 @@ Public Class frmUSBRemoval
     End Sub
 
     Private Sub ShowPage()
-        Dim Booboo As String
+        Dim sInstruction As String
 
         ' All navigation is hidden first and each page re-enables its own links. Page 4 never
         ' shows Next, so WizPage never exceeds 3. Cancel's text is reset because page 4 renames it
@@ -472,14 +472,14 @@ Public Class frmUSBRemoval
                 lblNext.Visible = True
                 lblCancel.Visible = True
                 lblInstructions.Text = ""
-                Booboo = "This program will guide you through the installation of Rendalor's USB driver." & vbCrLf
-                AddInstruction(Booboo, New String() {""})
-                Booboo = "Do NOT connect your unit until instructed (page 3." & vbCrLf
-                AddInstruction(Booboo, New String() {"BOLD"})
-                Booboo = "You can continue without a unit. Windows will complete the installation at a later time when a unit is plugged in." & vbCrLf & vbCrLf
-                Booboo &= "When properly connected the installed driver will be indicated below the picture to the left." & vbCrLf & vbCrLf
-                Booboo &= "When ready, press 'Next'."
-                AddInstruction(Booboo, New String() {""})
+                sInstruction = "This program will guide you through the installation of Rendalor's USB driver." & vbCrLf
+                AddInstruction(sInstruction, New String() {""})
+                sInstruction = "Do NOT connect your unit until instructed (page 3." & vbCrLf
+                AddInstruction(sInstruction, New String() {"BOLD"})
+                sInstruction = "You can continue without a unit. Windows will complete the installation at a later time when a unit is plugged in." & vbCrLf & vbCrLf
+                sInstruction &= "When properly connected the installed driver will be indicated below the picture to the left." & vbCrLf & vbCrLf
+                sInstruction &= "When ready, press 'Next'."
+                AddInstruction(sInstruction, New String() {""})
                 lblPage.Text = "Page 1"
 
             ' Case indices are one less than the page shown: WizPage 1 is "Page 2".
@@ -488,9 +488,9 @@ Public Class frmUSBRemoval
                 ' Old INFs are removed and the new files copied before the library's driver
                 ' removal runs.
                 If Forward Then
-                    Booboo = "Finding and removing driver files for previous versions ..." & vbCrLf & vbCrLf
-                    Booboo &= "This may take several seconds." & vbCrLf & "Please be patient ..."
-                    lblInstructions.Text = Booboo
+                    sInstruction = "Finding and removing driver files for previous versions ..." & vbCrLf & vbCrLf
+                    sInstruction &= "This may take several seconds." & vbCrLf & "Please be patient ..."
+                    lblInstructions.Text = sInstruction
                     InstallFiles()
                     Application.DoEvents()
                     RemoveTheDriver()
@@ -498,9 +498,9 @@ Public Class frmUSBRemoval
                 lblBack.Visible = True
                 lblNext.Visible = True
                 lblCancel.Visible = True
-                Booboo = "You are now ready to copy the new driver files." & vbCrLf & vbCrLf
-                Booboo &= "Press 'Next' to continue."
-                lblInstructions.Text = Booboo
+                sInstruction = "You are now ready to copy the new driver files." & vbCrLf & vbCrLf
+                sInstruction &= "Press 'Next' to continue."
+                lblInstructions.Text = sInstruction
                 lblPage.Text = "Page 2"
 
             Case 2
@@ -510,26 +510,26 @@ Public Class frmUSBRemoval
                 pctrUSBInstall.Visible = False
                 panelContinueAnyway.Visible = True
                 If Forward Then
-                    Booboo = "Driver installation in progress ..." & vbCrLf & vbCrLf
-                    lblInstructions.Text = Booboo
+                    sInstruction = "Driver installation in progress ..." & vbCrLf & vbCrLf
+                    lblInstructions.Text = sInstruction
                     InstallTheDriver()
                 End If
                 lblBack.Visible = True
                 lblNext.Visible = True
                 lblCancel.Visible = True
                 lblInstructions.Text = ""
-                Booboo = "Driver files have been copied to you PC." & vbCrLf & vbCrLf
-                Booboo &= "Windows is ready to complete the installation process." & vbCrLf
+                sInstruction = "Driver files have been copied to you PC." & vbCrLf & vbCrLf
+                sInstruction &= "Windows is ready to complete the installation process." & vbCrLf
                 lblInstructions.SuspendLayout()
-                AddInstruction(Booboo, New String() {""})
+                AddInstruction(sInstruction, New String() {""})
 
-                Booboo = "Please make sure the Rendalor unit is attached via USB." & vbCrLf
-                AddInstruction(Booboo, New String() {"Bold", "Underline"})
+                sInstruction = "Please make sure the Rendalor unit is attached via USB." & vbCrLf
+                AddInstruction(sInstruction, New String() {"Bold", "Underline"})
 
-                Booboo = "NOTE: If an Rendalor instrument is not currently "
-                Booboo &= "available, press 'Next' now.  Windows will complete the "
-                Booboo &= "installation when you connect an instrument later." & vbCrLf
-                AddInstruction(Booboo, New String() {""})
+                sInstruction = "NOTE: If an Rendalor instrument is not currently "
+                sInstruction &= "available, press 'Next' now.  Windows will complete the "
+                sInstruction &= "installation when you connect an instrument later." & vbCrLf
+                AddInstruction(sInstruction, New String() {""})
 
                 AddInstruction("Press 'Next' to continue.", New String() {""})
                 lblInstructions.ResumeLayout()
@@ -537,27 +537,27 @@ Public Class frmUSBRemoval
 
             Case 3
                 lblPage.Text = "Page ..."
-                Booboo = "To complete the installation Windows Plug and Play will search for your device ..." & vbCrLf & vbCrLf
-                Booboo &= "NOTE:  Two devices will be installed." & vbCrLf
-                Booboo &= vbTab & "1.  Rendalor USB Interface." & vbCrLf
-                Booboo &= vbTab & "2.  Rendalor Master Series Instrument, ver C." & vbCrLf & vbCrLf
-                Booboo &= "This may take several minutes.  Please be patient." & vbCrLf & vbCrLf
-                Booboo &= "An Rendalor instrument must be connected for this step." & vbCrLf
-                Booboo &= "If you don't have an instrument available, close now and Windows" & vbCrLf
-                Booboo &= "will complete the installation when you connect an instrument."
-                MsgBox(Booboo, MsgBoxStyle.Information, "Windows Device Installation")
-                Booboo = "Scanning for your instrument..." & vbCrLf
-                AddInstruction(Booboo, New String() {""})
-                Booboo = "Two devices will be installed."
-                AddInstruction(Booboo, New String() {"Underline"})
-                Booboo = "  1.  Rendalor USB Interface." & vbCrLf
-                Booboo &= "  2.  Rendalor Master Series Instrument" & vbCrLf
-                AddInstruction(Booboo, New String() {"Bold"})
-                Booboo = "If you don't see the 'Found New Hardware Wizard' after several minutes try repeating the last two steps." & vbCrLf & vbCrLf
-                Booboo &= "If prompted for driver file location, 'Browse' to the folder shown below." & vbCrLf & vbCrLf
-                Booboo &= "If an instrument is not available close now and Windows "
-                Booboo &= "will complete the installation later."
-                AddInstruction(Booboo, New String() {""}, False)
+                sInstruction = "To complete the installation Windows Plug and Play will search for your device ..." & vbCrLf & vbCrLf
+                sInstruction &= "NOTE:  Two devices will be installed." & vbCrLf
+                sInstruction &= vbTab & "1.  Rendalor USB Interface." & vbCrLf
+                sInstruction &= vbTab & "2.  Rendalor Master Series Instrument, ver C." & vbCrLf & vbCrLf
+                sInstruction &= "This may take several minutes.  Please be patient." & vbCrLf & vbCrLf
+                sInstruction &= "An Rendalor instrument must be connected for this step." & vbCrLf
+                sInstruction &= "If you don't have an instrument available, close now and Windows" & vbCrLf
+                sInstruction &= "will complete the installation when you connect an instrument."
+                MsgBox(sInstruction, MsgBoxStyle.Information, "Windows Device Installation")
+                sInstruction = "Scanning for your instrument..." & vbCrLf
+                AddInstruction(sInstruction, New String() {""})
+                sInstruction = "Two devices will be installed."
+                AddInstruction(sInstruction, New String() {"Underline"})
+                sInstruction = "  1.  Rendalor USB Interface." & vbCrLf
+                sInstruction &= "  2.  Rendalor Master Series Instrument" & vbCrLf
+                AddInstruction(sInstruction, New String() {"Bold"})
+                sInstruction = "If you don't see the 'Found New Hardware Wizard' after several minutes try repeating the last two steps." & vbCrLf & vbCrLf
+                sInstruction &= "If prompted for driver file location, 'Browse' to the folder shown below." & vbCrLf & vbCrLf
+                sInstruction &= "If an instrument is not available close now and Windows "
+                sInstruction &= "will complete the installation later."
+                AddInstruction(sInstruction, New String() {""}, False)
                 lblPage.Text = "Page 4"
                 ScanForDriver()
                 lblBack.Visible = True
