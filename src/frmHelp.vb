@@ -24,16 +24,13 @@ Public Class frmHelp
         Dim strTheFile As String
         Dim intFileNum As Integer
         Dim strContents As String
-        Dim bRetval As Boolean
         Dim pctrStream As Stream
 
         ' Help.txt must sit in the program's own folder.
         strTheFile = Application.StartupPath & "\" & "Help.txt"
 
         'Read the text file and put the contents in the Textbox
-        bRetval = File.Exists(strTheFile)
-
-        If bRetval Then
+        If File.Exists(strTheFile) Then
             intFileNum = FreeFile()
             ' FileGet fills the string to its current length, so the Space(LOF) buffer takes in
             ' the whole file: a 1,500-byte file gives a 1,500-character buffer.
@@ -60,19 +57,15 @@ Public Class frmHelp
     Private Sub bttnDeviceManager_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bttnDeviceManager.Click
         'Launch the Windows Device Manager
 
-        Dim fromhwnd As System.IntPtr
-        fromhwnd = Me.Handle
         ' Show command 1 opens the window at its normal size and position.
-        ShellExecute(fromhwnd.ToInt32, "OPEN", "devmgmt.msc", "", "", 1)
+        ShellExecute(Me.Handle.ToInt32, "OPEN", "devmgmt.msc", "", "", 1)
 
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         'Do a new scan for the UsbDriver
 
-        Dim test As Integer
-
-        test = LorvivelScanDriver()
+        LorvivelScanDriver()
 
     End Sub
 

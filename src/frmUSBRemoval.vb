@@ -567,24 +567,21 @@ Public Class frmUSBRemoval
     End Sub
 
     Private Sub RemoveTheDriver()
-        Dim res As Integer
         ' Calls the RemoveDriver2 export; the result is ignored.
-        res = PepsiRemoveDriver()
+        PepsiRemoveDriver()
     End Sub
 
     Private Sub InstallTheDriver()
-        Dim res As Integer
         Dim sFullInfPath As String = SourceFolder & "\AnrMstr.inf"
         ' The second argument is the source folder, not a .sys path. The result is ignored.
-        res = PepsiInstallDriver(sFullInfPath, SourceFolder)
+        PepsiInstallDriver(sFullInfPath, SourceFolder)
     End Sub
 
     ''' <summary>
     ''' Invokes the RemoveDriver export declared as PepsiScanDriver; its result is ignored.
     ''' </summary>
     Private Sub ScanForDriver()
-        Dim res As Integer
-        res = PepsiScanDriver()
+        PepsiScanDriver()
     End Sub
 
     Private Function FindaDriver() As String
@@ -771,7 +768,6 @@ Public Class frmUSBRemoval
 
     Private Function GetOSVersion() As String
         Dim ovi As OSVersionInfo = New OSVersionInfo
-        Dim bRet As Boolean
         Dim sMessage As String
         Dim NeedsSP As Boolean = False
         Dim Supported As Boolean = False
@@ -781,7 +777,7 @@ Public Class frmUSBRemoval
         ' The size field must be filled before the call, which reads it to tell which structure it
         ' was given.
         ovi.OSVersionInfoSize = Marshal.SizeOf(ovi)
-        bRet = API.GetVersionEx(ovi)
+        API.GetVersionEx(ovi)
 
         ' platformId 1 is the Windows 95/98/ME family, told apart by minorVersion 0, 10 and 90.
         ' platformId 2 is the NT family, where 5.0 is Windows 2000 and 5.1 is XP.
