@@ -422,10 +422,7 @@ Public Class frmUSBRemoval
                 s &= "    Press 'Yes' to run the Installation Troubleshooter." & vbCrLf
                 s &= "    Press 'No' to exit as is and complete the installation later." & vbCrLf
                 s &= "    Press 'Cancel' to continue waiting for Windows initialization to complete."
-                ' OkCancel (1) plus AbortRetryIgnore (2) sums to 3, which is the YesNoCancel
-                ' button set. That matches the Yes/No/Cancel choices in the text, and Information
-                ' adds the icon.
-                Dim Answer As MsgBoxResult = MsgBox(s, MsgBoxStyle.Information + MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore, "Incomplete Installation")
+                Dim Answer As MsgBoxResult = MsgBox(s, MsgBoxStyle.Information + MsgBoxStyle.YesNoCancel, "Incomplete Installation")
                 ' Yes opens help and keeps the wizard open, Cancel keeps waiting, and No (the
                 ' Else) closes.
                 If Answer = MsgBoxResult.Yes Then
@@ -781,18 +778,18 @@ Public Class frmUSBRemoval
 
         ' platformId 1 is the Windows 95/98/ME family, told apart by minorVersion 0, 10 and 90.
         ' platformId 2 is the NT family, where 5.0 is Windows 2000 and 5.1 is XP.
-        If ovi.platformId = 0 Then
+        If ovi.platformId = MyPlatform.Windows_32 Then
             sMessage = sMessage & "Windows 32"
             'Ensure operating system is Win32s.
-        ElseIf (ovi.platformId = 1 And ovi.minorVersion = 0) Then
+        ElseIf (ovi.platformId = MyPlatform.Windows_95_98_ME And ovi.minorVersion = 0) Then
             sMessage = sMessage & "Windows 95"
             'If ovi.minorVersion is 10 then operating system is Win98.
-        ElseIf ((ovi.platformId = 1) And (ovi.minorVersion = 10)) Then
+        ElseIf ((ovi.platformId = MyPlatform.Windows_95_98_ME) And (ovi.minorVersion = 10)) Then
             sMessage = sMessage & "Windows 98"
             'If ovi.minorVersion is 90 then operating system is WinME.
-        ElseIf ((ovi.platformId = 1) And (ovi.minorVersion = 90)) Then
+        ElseIf ((ovi.platformId = MyPlatform.Windows_95_98_ME) And (ovi.minorVersion = 90)) Then
             sMessage = sMessage & "Windows ME"
-        ElseIf ovi.platformId = 2 And ovi.majorVersion < 5 Then
+        ElseIf ovi.platformId = MyPlatform.Windows_NT_2K_XP And ovi.majorVersion < 5 Then
             sMessage = sMessage & "Windows NT"
             'Ensure operating system is Windows NT.
             'NT Serv Pack 3 is NT version 4.0 w/Serv Pack 2.
@@ -802,13 +799,13 @@ Public Class frmUSBRemoval
             'ovi.ServicePackMajor indicates the build number.
             'ovi.ServicePackMajor returns a value of 4 and 
             'ovi.ServicePackMinor returns a value of 2 after SP3 is installed.
-        ElseIf ovi.platformId = 2 And ovi.majorVersion = 5 And ovi.minorVersion = 0 Then
+        ElseIf ovi.platformId = MyPlatform.Windows_NT_2K_XP And ovi.majorVersion = 5 And ovi.minorVersion = 0 Then
             sMessage = sMessage & "Windows 2K"
             ' Windows 2000 below SP4 and XP below SP2 get the service pack notice instead of the
             ' unsupported warning.
             NeedsSP = ovi.ServicePackMajor < 4
             Supported = True
-        ElseIf ovi.platformId = 2 And ovi.majorVersion = 5 And ovi.minorVersion = 1 Then
+        ElseIf ovi.platformId = MyPlatform.Windows_NT_2K_XP And ovi.majorVersion = 5 And ovi.minorVersion = 1 Then
             sMessage = sMessage & "Windows XP"
             NeedsSP = ovi.ServicePackMajor < 2
             Supported = True
